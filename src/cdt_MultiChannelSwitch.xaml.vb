@@ -496,54 +496,66 @@ Partial Public Class UserControl3
     End Sub
     Public Sub Check11()
         ' The Checked handler runs inside this assignment, sees the flag, skips the Path event and
-        ' clears the flag. If the button is already checked, no Checked event fires and the flag
-        ' is not cleared here.
+        ' clears the flag. If the button is already checked, no Checked event fires, so the flag
+        ' is cleared after the assignment as well.
         preventCheck = 1
         rbChannel1.IsChecked = True
+        preventCheck = 0
     End Sub
     Public Sub Check12()
         preventCheck = 1
         rbChannel2.IsChecked = True
+        preventCheck = 0
     End Sub
     Public Sub Check13()
         preventCheck = 1
         rbChannel3.IsChecked = True
+        preventCheck = 0
     End Sub
     Public Sub Check14()
         preventCheck = 1
         rbChannel4.IsChecked = True
+        preventCheck = 0
     End Sub
     Public Sub Check15()
         preventCheck = 1
         rbChannel5.IsChecked = True
+        preventCheck = 0
     End Sub
     Public Sub Check16()
         preventCheck = 1
         rbChannel6.IsChecked = True
+        preventCheck = 0
     End Sub
     Public Sub Check21()
         preventCheck = 1
         rbChannel21.IsChecked = True
+        preventCheck = 0
     End Sub
     Public Sub Check22()
         preventCheck = 1
         rbChannel22.IsChecked = True
+        preventCheck = 0
     End Sub
     Public Sub Check23()
         preventCheck = 1
         rbChannel23.IsChecked = True
+        preventCheck = 0
     End Sub
     Public Sub Check24()
         preventCheck = 1
         rbChannel24.IsChecked = True
+        preventCheck = 0
     End Sub
     Public Sub Check25()
         preventCheck = 1
         rbChannel25.IsChecked = True
+        preventCheck = 0
     End Sub
     Public Sub Check26()
         preventCheck = 1
         rbChannel26.IsChecked = True
+        preventCheck = 0
     End Sub
     Private Sub btnOpen_Click(sender As Object, e As RoutedEventArgs) Handles btnOpen.Click
         DisconnectAll1()
