@@ -371,8 +371,8 @@ Partial Public Class UserControl3
         comConnectedEllipse.Height = 6
         ' Offset by half the 6-pixel size so the dot is centred on the stub's outer end, where the
         ' link line meets it.
-        comConnectedEllipse.SetValue(Canvas.LeftProperty, CDbl(comConnectedLine.X2 - 3))
-        comConnectedEllipse.SetValue(Canvas.TopProperty, CDbl(comConnectedLine.Y2 - 3))
+        comConnectedEllipse.SetValue(Canvas.LeftProperty, comConnectedLine.X2 - 3)
+        comConnectedEllipse.SetValue(Canvas.TopProperty, comConnectedLine.Y2 - 3)
 
 
         connectedSwitchXY.X = connectedSwitchXY.X
@@ -460,8 +460,8 @@ Partial Public Class UserControl3
         comConnectedEllipse2.Fill = Brushes.Black
         comConnectedEllipse2.Width = 6
         comConnectedEllipse2.Height = 6
-        comConnectedEllipse2.SetValue(Canvas.LeftProperty, CDbl(comConnectedLine2.X2 - 3))
-        comConnectedEllipse2.SetValue(Canvas.TopProperty, CDbl(comConnectedLine2.Y2 - 3))
+        comConnectedEllipse2.SetValue(Canvas.LeftProperty, comConnectedLine2.X2 - 3)
+        comConnectedEllipse2.SetValue(Canvas.TopProperty, comConnectedLine2.Y2 - 3)
 
 
         connectedSwitchXY.X = connectedSwitchXY.X
