@@ -288,7 +288,6 @@ Partial Public Class UserControl2
         comConnectedEllipse.SetValue(Canvas.LeftProperty, comConnectedLine.X2 - 3)
         comConnectedEllipse.SetValue(Canvas.TopProperty, comConnectedLine.Y2 - 3)
 
-        p1.X = p1.X
         p2.X = p2.X + comProtBox.Width / 2
         ' The wire meets the channel button 10 px below its top edge. For example, channel 1 at
         ' top 30 gives Y 40.
@@ -388,7 +387,6 @@ Partial Public Class UserControl2
         comConnectedEllipse2.SetValue(Canvas.LeftProperty, comConnectedLine2.X2 - 3)
         comConnectedEllipse2.SetValue(Canvas.TopProperty, comConnectedLine2.Y2 - 3)
 
-        p1.X = p1.X
         p2.X = p2.X + comProtBox.Width / 2
         p1.Y = p1.Y + 10
         p2.Y = p2.Y + 8

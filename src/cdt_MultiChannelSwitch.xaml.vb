@@ -375,7 +375,6 @@ Partial Public Class UserControl3
         comConnectedEllipse.SetValue(Canvas.TopProperty, comConnectedLine.Y2 - 3)
 
 
-        connectedSwitchXY.X = connectedSwitchXY.X
         comConnectedRbXY.X = comConnectedRbXY.X + comConnectedRb.Width / 2
         ' The link starts at the channel button's left edge, 10 pixels below its top.
         connectedSwitchXY.Y = connectedSwitchXY.Y + 10
@@ -464,7 +463,6 @@ Partial Public Class UserControl3
         comConnectedEllipse2.SetValue(Canvas.TopProperty, comConnectedLine2.Y2 - 3)
 
 
-        connectedSwitchXY.X = connectedSwitchXY.X
         comConnectedRbXY.X = comConnectedRbXY.X + comConnectedRb.Width / 2
         connectedSwitchXY.Y = connectedSwitchXY.Y + 10
         comConnectedRbXY.Y = comConnectedRbXY.Y + 8
