@@ -213,18 +213,18 @@ Partial Public Class UserControl2
     ''' </summary>
     Private Sub DrawConnectLine(ByVal ch As MultiportChannel1)
         Dim p1, p2 As Point
-        Dim chBox, comProtBox As Control
+        Dim chBox, comPortBox As Control
         Dim connectedLine As Shapes.Line
-        Dim canvasswitch_ As Canvas
+        Dim targetCanvas As Canvas
 
         ' rbCommon1 is alone in group Common1, so checking it leaves the channel buttons as they
         ' are.
         rbCommon1.IsChecked = True
         chBox = New Control
 
-        comProtBox = rbCommon1
+        comPortBox = rbCommon1
         connectedLine = m_connectedLine
-        canvasswitch_ = canvasSwitch
+        targetCanvas = canvasSwitch
 
         Select Case ch
             Case MultiportChannel1.Channel1
@@ -241,20 +241,20 @@ Partial Public Class UserControl2
                 chBox = rbChannel6
         End Select
 
-        p1 = chBox.TranslatePoint(New Point(0, 0), canvasswitch_)
-        p2 = comProtBox.TranslatePoint(New Point(0, 0), canvasswitch_)
+        p1 = chBox.TranslatePoint(New Point(0, 0), targetCanvas)
+        p2 = comPortBox.TranslatePoint(New Point(0, 0), targetCanvas)
         ' A UIElement can have only one parent, so the reused shapes are removed before being
         ' added again. Remove does nothing when the shape is absent.
-        canvasswitch_.Children.Remove(comConnectedLine)
-        canvasswitch_.Children.Remove(comConnectedEllipse)
+        targetCanvas.Children.Remove(comConnectedLine)
+        targetCanvas.Children.Remove(comConnectedEllipse)
 
         comConnectedLine.Stroke = Windows.Media.Brushes.Black
         ' The stub points toward the channel's side of the common terminal.
         If (p1.Y = p2.Y) Then
-            comConnectedLine.Y1 = p2.Y + comProtBox.Height / 2
+            comConnectedLine.Y1 = p2.Y + comPortBox.Height / 2
             comConnectedLine.Y2 = comConnectedLine.Y1
             If (p1.X > p2.X) Then
-                comConnectedLine.X1 = p2.X + comProtBox.Width - 2
+                comConnectedLine.X1 = p2.X + comPortBox.Width - 2
                 comConnectedLine.X2 = comConnectedLine.X1 + 17
             Else
                 comConnectedLine.X1 = p2.X
@@ -266,17 +266,17 @@ Partial Public Class UserControl2
             ' Channels 1 to 3 lie above and get Y 86 to 71; channels 4 to 6 lie below and get Y 99
             ' to 114.
             If (p1.X > p2.X) Then
-                comConnectedLine.X1 = p2.X + comProtBox.Width / 2 - 2
+                comConnectedLine.X1 = p2.X + comPortBox.Width / 2 - 2
                 comConnectedLine.X2 = comConnectedLine.X1 + 2
             Else
-                comConnectedLine.X1 = p2.X + comProtBox.Width / 2 - 2
+                comConnectedLine.X1 = p2.X + comPortBox.Width / 2 - 2
                 comConnectedLine.X2 = comConnectedLine.X1
             End If
             If (p1.Y < p2.Y) Then
                 comConnectedLine.Y1 = p2.Y + 1
                 comConnectedLine.Y2 = comConnectedLine.Y1 - 15
             Else
-                comConnectedLine.Y1 = p2.Y + comProtBox.Height - 2
+                comConnectedLine.Y1 = p2.Y + comPortBox.Height - 2
                 comConnectedLine.Y2 = comConnectedLine.Y1 + 15
             End If
         End If
@@ -288,18 +288,18 @@ Partial Public Class UserControl2
         comConnectedEllipse.SetValue(Canvas.LeftProperty, comConnectedLine.X2 - 3)
         comConnectedEllipse.SetValue(Canvas.TopProperty, comConnectedLine.Y2 - 3)
 
-        p2.X = p2.X + comProtBox.Width / 2
+        p2.X = p2.X + comPortBox.Width / 2
         ' The wire meets the channel button 10 px below its top edge. For example, channel 1 at
         ' top 30 gives Y 40.
         p1.Y = p1.Y + 10
         p2.Y = p2.Y + 8
 
-        canvasswitch_.Children.Add(comConnectedEllipse)
+        targetCanvas.Children.Add(comConnectedEllipse)
 
         'Drawing a line between two components.
         'Their respective location are obtained from the above points calculated.
 
-        canvasswitch_.Children.Remove(connectedLine)
+        targetCanvas.Children.Remove(connectedLine)
         connectedLine.Fill = Windows.Media.Brushes.Black
         connectedLine.Stroke = Windows.Media.Brushes.Black
         connectedLine.StrokeThickness = 2
@@ -313,8 +313,8 @@ Partial Public Class UserControl2
         Grid.SetColumn(connectedLine, 2)
         Grid.SetRowSpan(connectedLine, 2)
         ' Later children render on top, so the stub and wire draw over the dot.
-        canvasswitch_.Children.Add(comConnectedLine)
-        canvasswitch_.Children.Add(connectedLine)
+        targetCanvas.Children.Add(comConnectedLine)
+        targetCanvas.Children.Add(connectedLine)
     End Sub
     ''' <summary>
     ''' Same drawing as DrawConnectLine, for Switch 2, using Canvas1, rbCommon2 and the shapes
@@ -322,16 +322,16 @@ Partial Public Class UserControl2
     ''' </summary>
     Private Sub DrawConnectLine2(ByVal ch As MultiportChannel2)
         Dim p1, p2 As Point
-        Dim chBox, comProtBox As Control
+        Dim chBox, comPortBox As Control
         Dim connectedLine As Shapes.Line
-        Dim canvasswitch_ As Canvas
+        Dim targetCanvas As Canvas
 
         rbCommon2.IsChecked = True
         chBox = New Control
 
-        comProtBox = rbCommon2
+        comPortBox = rbCommon2
         connectedLine = m_connectedLine2
-        canvasswitch_ = Canvas1
+        targetCanvas = Canvas1
 
         Select Case ch
             Case MultiportChannel2.Channel21
@@ -348,17 +348,17 @@ Partial Public Class UserControl2
                 chBox = rbChannel26
         End Select
 
-        p1 = chBox.TranslatePoint(New Point(0, 0), canvasswitch_)
-        p2 = comProtBox.TranslatePoint(New Point(0, 0), canvasswitch_)
-        canvasswitch_.Children.Remove(comConnectedLine2)
-        canvasswitch_.Children.Remove(comConnectedEllipse2)
+        p1 = chBox.TranslatePoint(New Point(0, 0), targetCanvas)
+        p2 = comPortBox.TranslatePoint(New Point(0, 0), targetCanvas)
+        targetCanvas.Children.Remove(comConnectedLine2)
+        targetCanvas.Children.Remove(comConnectedEllipse2)
 
         comConnectedLine2.Stroke = Windows.Media.Brushes.Black
         If (p1.Y = p2.Y) Then
-            comConnectedLine2.Y1 = p2.Y + comProtBox.Height / 2
+            comConnectedLine2.Y1 = p2.Y + comPortBox.Height / 2
             comConnectedLine2.Y2 = comConnectedLine2.Y1
             If (p1.X > p2.X) Then
-                comConnectedLine2.X1 = p2.X + comProtBox.Width - 2
+                comConnectedLine2.X1 = p2.X + comPortBox.Width - 2
                 comConnectedLine2.X2 = comConnectedLine2.X1 + 17
             Else
                 comConnectedLine2.X1 = p2.X
@@ -366,17 +366,17 @@ Partial Public Class UserControl2
             End If
         Else
             If (p1.X > p2.X) Then
-                comConnectedLine2.X1 = p2.X + comProtBox.Width / 2 - 2
+                comConnectedLine2.X1 = p2.X + comPortBox.Width / 2 - 2
                 comConnectedLine2.X2 = comConnectedLine2.X1 + 2
             Else
-                comConnectedLine2.X1 = p2.X + comProtBox.Width / 2 - 2
+                comConnectedLine2.X1 = p2.X + comPortBox.Width / 2 - 2
                 comConnectedLine2.X2 = comConnectedLine2.X1
             End If
             If (p1.Y < p2.Y) Then
                 comConnectedLine2.Y1 = p2.Y + 1
                 comConnectedLine2.Y2 = comConnectedLine2.Y1 - 15
             Else
-                comConnectedLine2.Y1 = p2.Y + comProtBox.Height - 2
+                comConnectedLine2.Y1 = p2.Y + comPortBox.Height - 2
                 comConnectedLine2.Y2 = comConnectedLine2.Y1 + 15
             End If
         End If
@@ -387,16 +387,16 @@ Partial Public Class UserControl2
         comConnectedEllipse2.SetValue(Canvas.LeftProperty, comConnectedLine2.X2 - 3)
         comConnectedEllipse2.SetValue(Canvas.TopProperty, comConnectedLine2.Y2 - 3)
 
-        p2.X = p2.X + comProtBox.Width / 2
+        p2.X = p2.X + comPortBox.Width / 2
         p1.Y = p1.Y + 10
         p2.Y = p2.Y + 8
 
-        canvasswitch_.Children.Add(comConnectedEllipse2)
+        targetCanvas.Children.Add(comConnectedEllipse2)
 
         'Drawing a line between two components.
         'Their respective location are obtained from the above points calculated.
 
-        canvasswitch_.Children.Remove(connectedLine)
+        targetCanvas.Children.Remove(connectedLine)
         connectedLine.Fill = Windows.Media.Brushes.Black
         connectedLine.Stroke = Windows.Media.Brushes.Black
         connectedLine.StrokeThickness = 2
@@ -409,9 +409,9 @@ Partial Public Class UserControl2
         Grid.SetColumn(connectedLine, 2)
         Grid.SetRowSpan(connectedLine, 2)
 
-        canvasswitch_.Children.Add(comConnectedLine2)
+        targetCanvas.Children.Add(comConnectedLine2)
 
-        canvasswitch_.Children.Add(connectedLine)
+        targetCanvas.Children.Add(connectedLine)
 
     End Sub
 
