@@ -297,29 +297,29 @@ Partial Public Class UserControl3
         ' is not hit-testable, so only code checks it.
         rbCommon1.IsChecked = True
 
-        Dim comConnectedSwitch As New Control()
+        Dim connectedSwitch As New Control()
         Dim comConnectedRb As Control = rbCommon1
         Dim connectedLine As Line = m_connectedLine
         Dim targetCanvas As Canvas = canvasSwitch
 
         Select Case ch
             Case MultiportChannel1.Channel1
-                comConnectedSwitch = rbChannel1
+                connectedSwitch = rbChannel1
             Case MultiportChannel1.Channel2
-                comConnectedSwitch = rbChannel2
+                connectedSwitch = rbChannel2
             Case MultiportChannel1.Channel3
-                comConnectedSwitch = rbChannel3
+                connectedSwitch = rbChannel3
             Case MultiportChannel1.Channel4
-                comConnectedSwitch = rbChannel4
+                connectedSwitch = rbChannel4
             Case MultiportChannel1.Channel5
-                comConnectedSwitch = rbChannel5
+                connectedSwitch = rbChannel5
             Case MultiportChannel1.Channel6
-                comConnectedSwitch = rbChannel6
+                connectedSwitch = rbChannel6
         End Select
 
         ' These are top-left corners in canvas coordinates. Both buttons must already be in this
         ' canvas's visual tree for TranslatePoint to succeed.
-        Dim connectedSwitchXY As Point = comConnectedSwitch.TranslatePoint(New Point(0, 0), targetCanvas)
+        Dim connectedSwitchXY As Point = connectedSwitch.TranslatePoint(New Point(0, 0), targetCanvas)
         Dim comConnectedRbXY As Point = comConnectedRb.TranslatePoint(New Point(0, 0), targetCanvas)
 
         ' A UIElement can have only one visual parent, so each shape is removed before it is added
@@ -402,26 +402,26 @@ Partial Public Class UserControl3
     Private Sub DrawConnectLine2(ch As MultiportChannel2)
         rbCommon2.IsChecked = True
 
-        Dim comConnectedSwitch As New Control()
+        Dim connectedSwitch As New Control()
         Dim comConnectedRb As Control = rbCommon2
         Dim connectedLine As Line = m_connectedLine2
         Dim targetCanvas As Canvas = Canvas1
         Select Case ch
             Case MultiportChannel2.Channel21
-                comConnectedSwitch = rbChannel21
+                connectedSwitch = rbChannel21
             Case MultiportChannel2.Channel22
-                comConnectedSwitch = rbChannel22
+                connectedSwitch = rbChannel22
             Case MultiportChannel2.Channel23
-                comConnectedSwitch = rbChannel23
+                connectedSwitch = rbChannel23
             Case MultiportChannel2.Channel24
-                comConnectedSwitch = rbChannel24
+                connectedSwitch = rbChannel24
             Case MultiportChannel2.Channel25
-                comConnectedSwitch = rbChannel25
+                connectedSwitch = rbChannel25
             Case MultiportChannel2.Channel26
-                comConnectedSwitch = rbChannel26
+                connectedSwitch = rbChannel26
         End Select
 
-        Dim connectedSwitchXY As Point = comConnectedSwitch.TranslatePoint(New Point(0, 0), targetCanvas)
+        Dim connectedSwitchXY As Point = connectedSwitch.TranslatePoint(New Point(0, 0), targetCanvas)
         Dim comConnectedRbXY As Point = comConnectedRb.TranslatePoint(New Point(0, 0), targetCanvas)
 
         targetCanvas.Children.Remove(comConnectedLine2)
